@@ -439,5 +439,203 @@ L1:
         Byt_(8 + KaydırCon_) = 3
     End Sub
 
+    ''' <summary>
+    ''' Puts a request byte at index Sıra, moved up by the bytes doubled before it. A byte of 16 is
+    ''' sent twice and counted in Kaydır_.
+    ''' </summary>
+    Private Sub KaydırYaz(ByVal Sıra As Integer, ByVal Deger As Byte)
+        Byt_(Sıra + Kaydır_) = Deger
+        If Deger = 16 Then
+            Kaydır_ = Kaydır_ + 1
+            Byt_(Sıra + Kaydır_) = 16
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Fills Byt_(0..) with the header of an S7 request, up to the doubled 16 at index
+    ''' 20 and its transport size: 00 0C 03 ref F1 seq 32 01 00 00 01 00, then the parameter and data
+    ''' lengths, the function (04 read, 05 write), one item, 12 0A 10 10. Kaydır_ starts from 0.
+    ''' </summary>
+    Private Sub S7BasYap(ByVal Fonksiyon As Byte, ByVal VeriBoy As Integer, ByVal Transport As Byte)
+        Kaydır_ = 0
+        Byt_(0) = 0
+        Byt_(1) = 12
+        Byt_(2) = 3
+        Byt_(3) = PokeNo_
+        Byt_(4) = 241
+        KaydırYaz(5, Byt15_Hile_)
+        KaydırYaz(6, 50)
+        KaydırYaz(7, 1)
+        KaydırYaz(8, 0)
+        KaydırYaz(9, 0)
+        KaydırYaz(10, 1)
+        KaydırYaz(11, 0)
+        KaydırYaz(12, 0)
+        KaydırYaz(13, 14)
+        KaydırYaz(14, VeriBoy \ 256)
+        KaydırYaz(15, VeriBoy Mod 256)
+        KaydırYaz(16, Fonksiyon)
+        KaydırYaz(17, 1)
+        KaydırYaz(18, 18)
+        KaydırYaz(19, 10)
+        ' The 10 at index 20 is always sent twice; the request lengths of steps 21 and 31 count it.
+        Byt_(20 + Kaydır_) = 16
+        Byt_(21 + Kaydır_) = 16
+        KaydırYaz(22, Transport)
+    End Sub
+
+    ''' <summary>
+    ''' Fills Byt_(23..30) with the count, the block, the area and the start address in bits of
+    ''' row Satır, high bytes first.
+    ''' </summary>
+    Private Sub S7AdresYap(ByVal Satır As Integer, ByVal Adet As Integer, ByVal BitAdres As Integer)
+        Dim Blok As Integer = Val(DataGridView2.Rows(Satır).Cells(9).Value)
+        KaydırYaz(23, Adet \ 256)
+        KaydırYaz(24, Adet Mod 256)
+        KaydırYaz(25, Blok \ 256)
+        KaydırYaz(26, Blok Mod 256)
+        KaydırYaz(27, DataGridView2.Rows(Satır).Cells(10).Value)
+        KaydırYaz(28, BitAdres \ 65536)
+        KaydırYaz(29, (BitAdres \ 256) Mod 256)
+        KaydırYaz(30, BitAdres Mod 256)
+    End Sub
+
+    Private Sub QuerySringYap()
+        ' The request covers RowNo_ and the rows after it that ReadValue decodes from the same
+        ' answer: same group, area and block, each starting where the bytes before it end. A bit
+        ' row takes one byte, shared with the bit rows right after it on the same byte; a Date row
+        ' takes four.
+        Dim Adres As Integer = Val(DataGridView2.Rows(RowNo_).Cells(11).Value)
+        Dim Boy, i As Integer
+        BeklenenByt_ = 0
+        For i = RowNo_ To DataGridView2.RowCount - 1
+            If DataGridView2.Rows(i).Cells(1).Value <> DataGridView2.Rows(RowNo_).Cells(1).Value Then Exit For
+            If DataGridView2.Rows(i).Cells(9).Value <> DataGridView2.Rows(RowNo_).Cells(9).Value Then Exit For
+            If DataGridView2.Rows(i).Cells(10).Value <> DataGridView2.Rows(RowNo_).Cells(10).Value Then Exit For
+            If Val(DataGridView2.Rows(i).Cells(11).Value) <> Adres + BeklenenByt_ Then Exit For
+            Boy = DataGridView2.Rows(i).Cells(8).Value
+            If DataGridView2.Rows(i).Cells(5).Value = "Date" Then Boy = 4
+            If Boy = 0 Then
+                Boy = 1
+                If i < DataGridView2.RowCount - 1 Then
+                    If DataGridView2.Rows(i).Cells(11).Value = DataGridView2.Rows(i + 1).Cells(11).Value And DataGridView2.Rows(i + 1).Cells(12).Value <> "" _
+                        And DataGridView2.Rows(i).Cells(9).Value = DataGridView2.Rows(i + 1).Cells(9).Value _
+                        And DataGridView2.Rows(i).Cells(10).Value = DataGridView2.Rows(i + 1).Cells(10).Value _
+                        And DataGridView2.Rows(i).Cells(1).Value = DataGridView2.Rows(i + 1).Cells(1).Value Then Boy = 0
+                End If
+            End If
+            If BeklenenByt_ + Boy > 222 Then Exit For
+            BeklenenByt_ = BeklenenByt_ + Boy
+        Next
+
+        S7BasYap(4, 0, 2)
+        S7AdresYap(RowNo_, BeklenenByt_, Adres * 8)
+        Byt_(31 + Kaydır_) = 16
+        Byt_(32 + Kaydır_) = 3
+    End Sub
+
+    Private Sub WriteQuerySringYap()
+        ' The value that integer_kontrol left in Cells(7) of row YazRowNo(YazSıra), encoded for
+        ' its type as ReadValue decodes it, high byte first; a bit row writes one bit.
+        Dim Satır As Integer = YazRowNo(YazSıra)
+        Dim Tip As String = DataGridView2.Rows(Satır).Cells(5).Value
+        Dim Deger As String = DataGridView2.Rows(Satır).Cells(7).Value
+        Dim Sayi As Long
+        Dim Taban, i As Integer
+        Select Case Tip
+            Case "Boolean"
+                BeklenenByt_ = 1
+                If CBool(Deger) Then Sayi = 1
+            Case "Usigned int8", "Signed int8"
+                BeklenenByt_ = 1
+                Sayi = CLng(Deger)
+            Case "Usigned int16", "Signed int16"
+                BeklenenByt_ = 2
+                Sayi = CLng(Deger)
+            Case "Counter"
+                ' BCD: 523 is 05 23.
+                BeklenenByt_ = 2
+                Sayi = CLng("&H" & Deger)
+            Case "Simatic Time"
+                ' Bits 12-13 hold the base of 10 ms, 100 ms, 1 s or 10 s, picked by the ranges of
+                ' S5Time, and three BCD digits the count of that base.
+                BeklenenByt_ = 2
+                Sayi = ZamanMs(Deger)
+                If Sayi > 994 Then Taban = 1
+                If Sayi > 99949 Then Taban = 2
+                If Sayi > 999499 Then Taban = 3
+                Sayi = Taban * 4096 + CLng("&H" & CStr(Math.Round(Sayi / (10 ^ (Taban + 1)))))
+            Case "Date"
+                BeklenenByt_ = 2
+                Sayi = DateDiff(DateInterval.Day, New Date(627667488000000000), CDate(Deger))
+            Case "Floatpoint"
+                BeklenenByt_ = 4
+                Sayi = BitConverter.ToInt32(BitConverter.GetBytes(CSng(Deger)), 0)
+            Case "Time", "Time Of Day"
+                BeklenenByt_ = 4
+                Sayi = ZamanMs(Deger)
+            Case Else
+                BeklenenByt_ = 4
+                Sayi = CLng(Deger)
+        End Select
+        Dim Bytes() As Byte = BitConverter.GetBytes(Sayi)
+        Dim BitAdres As Integer = Val(DataGridView2.Rows(Satır).Cells(11).Value) * 8
+
+        If Tip = "Boolean" Then
+            S7BasYap(5, 5, 1)
+            S7AdresYap(Satır, 1, BitAdres + Val(DataGridView2.Rows(Satır).Cells(12).Value))
+            KaydırYaz(31, 0)
+            KaydırYaz(32, 3)
+            KaydırYaz(33, 0)
+            KaydırYaz(34, 1)
+        Else
+            S7BasYap(5, 4 + BeklenenByt_, 2)
+            S7AdresYap(Satır, BeklenenByt_, BitAdres)
+            KaydırYaz(31, 0)
+            KaydırYaz(32, 4)
+            KaydırYaz(33, 0)
+            KaydırYaz(34, BeklenenByt_ * 8)
+        End If
+        For i = 0 To BeklenenByt_ - 1
+            KaydırYaz(35 + i, Bytes(BeklenenByt_ - 1 - i))
+        Next
+        Byt_(35 + BeklenenByt_ + Kaydır_) = 16
+        Byt_(36 + BeklenenByt_ + Kaydır_) = 3
+    End Sub
+
+    ''' <summary>
+    ''' Milliseconds of a time text as Time, TimeOfDay and S5Time write it: fields joined by
+    ''' AyracTime, the last one seconds and whole milliseconds after a dot, an optional "-" first.
+    ''' </summary>
+    Private Function ZamanMs(ByVal Deger As String) As Long
+        Dim Carpan() As Long = {1000, 60000, 3600000, 86400000}
+        Dim Parca() As String = Split(Replace(Deger, "-", ""), AyracTime)
+        Dim Saniye() As String = Split(Parca(Parca.Length - 1), ".")
+        Dim i As Integer
+        If Saniye.Length > 1 Then ZamanMs = Val(Saniye(1))
+        Parca(Parca.Length - 1) = Saniye(0)
+        For i = 0 To Parca.Length - 1
+            ZamanMs = ZamanMs + Val(Parca(Parca.Length - 1 - i)) * Carpan(i)
+        Next
+        If Mid(Deger, 1, 1) = "-" Then ZamanMs = -ZamanMs
+    End Function
+
+    Private Sub DisConStrYap()
+        ' Two frames: the disconnect 00 0C 03 ref 80 at Byt_(0..7) and the adapter's 01 04 02 at
+        ' Byt_(8..13), each with DLE ETX before the BCC that steps 100 and 103 add.
+        Byt_(0) = 0
+        Byt_(1) = 12
+        Byt_(2) = 3
+        Byt_(3) = PokeNo_
+        Byt_(4) = 128
+        Byt_(5) = 16
+        Byt_(6) = 3
+        Byt_(8) = 1
+        Byt_(9) = 4
+        Byt_(10) = 2
+        Byt_(11) = 16
+        Byt_(12) = 3
+    End Sub
+
 
 End Class

@@ -588,8 +588,8 @@ Partial Public Class MpiServer
         End If
       End If
 
-      RaiseEvent SetErr(Me, YazRowNo(YazSıra))
-      RaiseEvent ReadValue(Me, YazRowNo(YazSıra), DataGridView2.Rows(YazRowNo(YazSıra)).Cells(6).Value)
+      RaiseEvent SetErr_(Me, YazRowNo(YazSıra))
+      RaiseEvent ReadValue_(Me, YazRowNo(YazSıra), DataGridView2.Rows(YazRowNo(YazSıra)).Cells(6).Value)
       ReadValueBlok(YazRowNo(YazSıra)) = True
       ConnectStrYap()
       SerialPort1.Write(STX)
@@ -631,7 +631,7 @@ Partial Public Class MpiServer
             DataGridView1.Rows(Senkron(RowNo_)).DefaultCellStyle.BackColor = Color.Salmon
           End If
         End If
-        RaiseEvent ReadErr(Me, RowNo_)
+        RaiseEvent ReadErr_(Me, RowNo_)
         ReadValueBlok(RowNo_) = True
         RowNo_ += 1
         GroupCyc()
@@ -665,6 +665,13 @@ GoEnd:
     ' RcvCnt is cleared every tick, so the next tick counts as silent unless it is set again in
     ' between.
     RcvCnt = 0
+  End Sub
+
+  ''' <summary>
+  ''' Raised on a worker thread: it only counts the arrival for Poke_Tick, which reads the data.
+  ''' </summary>
+  Private Sub SerialPort1_DataReceived(ByVal sender As Object, ByVal e As System.IO.Ports.SerialDataReceivedEventArgs) Handles SerialPort1.DataReceived
+    RcvCnt += 1
   End Sub
 
 

@@ -54,7 +54,7 @@ Partial Public Class MpiServer
                 BadCount.Text = 0
             End If
             ConOff()
-            RaiseEvent TimeOut_()
+            RaiseEvent TimeOut_(Me)
         End If
     End Sub
     Private Sub ConOff()
