@@ -69,7 +69,9 @@ Partial Public Class MpiServer
     End If
 
     Dim N As Char
-    Dim Read_Buffer As String = SerialPort1.ReadExisting
+    ' Mono's ReadExisting waits for data when none has come, so it is called only when some has.
+    Dim Read_Buffer As String = ""
+    If SerialPort1.BytesToRead > 0 Then Read_Buffer = SerialPort1.ReadExisting
     Dim I As Integer
     For I = 1 To Read_Buffer.Length
       N = Mid(Read_Buffer, I, 1)

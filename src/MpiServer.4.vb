@@ -169,7 +169,7 @@ XXX:
                     Tmp_s = Tmp(3)
                     YeniByt = YeniByt + 1
                 ElseIf DataGridView2.Rows(RowNo_).Cells(5).Value = "Signed int8" Then
-                    If Byt_Rcv_(Nihai_ + YeniByt) < 128 Then
+                    If Tmp(3) < 128 Then
                         Tmp_s = Tmp(3)
                     Else
                         ' Two's complement: 200 becomes -56.
@@ -191,7 +191,9 @@ XXX:
                         If Tmp(3) < 10 Then
                             Tmp_ = Hex(Tmp(3))
                         Else
+                            ' The row's two bytes are passed over, so the next row is read from its own.
                             Err_ = True
+                            YeniByt = YeniByt + 2
                             GoTo XXY
                         End If
 

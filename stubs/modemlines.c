@@ -3,12 +3,16 @@
  * Mono's SerialPort.Open sets them through ioctl, which a pseudo-terminal refuses. Loaded with
  * LD_PRELOAD, this answers TIOCMGET, TIOCMSET, TIOCMBIS and TIOCMBIC where the real call fails,
  * keeping the lines the program set and reporting CTS, DSR and CD as up, as a connected line
- * would. Every other call goes on to the real ioctl.
+ * would. A pseudo-terminal also drops the parity bit that tcsetattr asks for, which glibc then
+ * reports as EINVAL once nothing else changes (on a second open): such a call is made again
+ * without it. Every other call goes on to the real one.
  */
 #define _GNU_SOURCE
 #include <dlfcn.h>
 #include <stdarg.h>
+#include <errno.h>
 #include <sys/ioctl.h>
+#include <termios.h>
 
 static int lines[1024];
 
@@ -32,4 +36,17 @@ int ioctl(int fd, unsigned long request, ...)
     case TIOCMBIC: lines[fd] &= ~*bits; return 0;
     }
     return r;
+}
+
+int tcsetattr(int fd, int action, const struct termios *t)
+{
+    static int (*real)(int, int, const struct termios *);
+    if (!real)
+        real = (int (*)(int, int, const struct termios *))dlsym(RTLD_NEXT, "tcsetattr");
+    int r = real(fd, action, t);
+    if (r == 0 || errno != EINVAL || !(t->c_cflag & PARENB))
+        return r;
+    struct termios c = *t;
+    c.c_cflag &= ~PARENB;
+    return real(fd, action, &c);
 }

@@ -62,6 +62,16 @@ Public Class Host
         Events.Add("GenericErr " & Message)
     End Sub
 
+    ''' <summary>A tag line of station 1 in group node Group ("Group 1'Cycle 1").</summary>
+    Public Shared Function Tag(ByVal Group As String, ByVal Address As String, ByVal Name As String, ByVal Type As String) As String
+        Return "Station 1'Adress 2¶" & Group.Replace("'", "¶") & "¶" & Address & "¶" & Name & "¶" & Type & "¶¶"
+    End Function
+
+    ''' <summary>Loads a project of one network, station 1 and the given groups and tags.</summary>
+    Public Sub Load(ByVal Network As String, ByVal Groups() As String, ParamArray ByVal Tags() As String)
+        Server.LoadSettings_ = ProjectFile(Network, "Station 1'Adress 2", Groups, Tags)
+    End Sub
+
     ''' <summary>Writes a project file in the control's .mpi format and returns its path.</summary>
     Public Shared Function ProjectFile(ByVal Network As String, ByVal Station As String, ByVal Groups() As String, ByVal Tags() As String) As String
         Dim Path As String = IO.Path.GetTempFileName()
