@@ -36,6 +36,40 @@ Public Class Host
         Return GetType(Global.MpiServer.MpiServer).GetMethod(Name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(Server, Args)
     End Function
 
+    ''' <summary>Clicks a tree node as a user does, with the right button for its menu.</summary>
+    Public Sub Click(ByVal Node As TreeNode, Optional ByVal Button As MouseButtons = MouseButtons.Right)
+        Invoke("TreeView1_MouseUp", Server.TreeView1, New MouseEventArgs(Button, 1, Node.Bounds.X + 2, Node.Bounds.Y + 2, 0))
+        Server.GroupMenu.Close()
+    End Sub
+
+    ''' <summary>Answers the next dialog or message box: Handle gets each other form shown and says
+    ''' whether it has answered it.</summary>
+    Public Sub Answer(ByVal Handle As Func(Of Form, Boolean))
+        Dim Timer As New Timer With {.Interval = 50}
+        AddHandler Timer.Tick, Sub()
+                                   For Each Shown As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                       If Shown IsNot Form AndAlso Shown.Visible AndAlso Handle(Shown) Then Timer.Stop()
+                                   Next
+                               End Sub
+        Timer.Start()
+    End Sub
+
+    ''' <summary>Answers the next message box or dialog with its button of that text.</summary>
+    Public Sub Press(ByVal Text As String)
+        Answer(Function(Shown) Push(Shown, Text))
+    End Sub
+
+    Private Shared Function Push(ByVal Parent As Control, ByVal Text As String) As Boolean
+        For Each Child As Control In Parent.Controls
+            If TypeOf Child Is Button AndAlso Child.Text = Text Then
+                CType(Child, Button).PerformClick()
+                Return True
+            End If
+            If Push(Child, Text) Then Return True
+        Next
+        Return False
+    End Function
+
     Public Function Has(ByVal Line As String) As Boolean
         Return Events.Contains(Line)
     End Function
