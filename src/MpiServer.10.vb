@@ -70,6 +70,10 @@ Partial Public Class MpiServer
                     End If
 
                     PlcAdress = value
+                    ' The station's tag rows are keyed by its text, so they follow it.
+                    For nw As Integer = 0 To DataGridView2.RowCount - 1
+                        If DataGridView2.Rows(nw).Cells(0).Value = TreeView1.Nodes(0).Nodes(0).Text Then DataGridView2.Rows(nw).Cells(0).Value = "Station 1" & "'" & "Adress " & PlcAdress
+                    Next
                     TreeView1.Nodes(0).Nodes(0).Text = "Station 1" & "'" & "Adress " & PlcAdress
                 End If
 

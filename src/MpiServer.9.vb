@@ -513,8 +513,8 @@ Hata:
                 Exit Property
             End If
             If TreeView1.Nodes.Count > 0 Then
-                PcAdress = value
                 TreeView1.Nodes(0).Text = value
+                NetPropertDoldur()
             End If
         End Set
     End Property

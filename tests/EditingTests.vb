@@ -214,4 +214,96 @@ Public Class EditingTests
             Assert.True(Grid.Columns(1).ReadOnly)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub GridMenuAndKeysInsertCutCopyPasteDelete()
+        Using H As New Host
+            H.Load(Net, {"Group 1'Cycle 1"}, Host.Tag("Group 1'Cycle 1", "MW 10", "Speed", "Usigned int16"), Host.Tag("Group 1'Cycle 1", "MB 20", "Level", "Usigned int8"))
+            Dim Grid As DataGridView = H.Server.DataGridView1
+            H.Click(Station(H).Nodes(0), MouseButtons.Left)
+            Dim RightClick As New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0)
+            Grid.ClearSelection()
+            H.Invoke("DataGridView1_MouseClick", Grid, RightClick)
+            H.Server.DataGridMenu.Close()
+            Assert.False(H.Server.CopyToolStripMenuItem.Enabled)
+
+            Grid.CurrentCell = Grid.Rows(0).Cells(0)
+            Grid.Rows(0).Selected = True
+            H.Invoke("DataGridView1_MouseClick", Grid, RightClick)
+            H.Server.DataGridMenu.Close()
+            Assert.True(H.Server.CopyToolStripMenuItem.Enabled)
+            H.Server.CopyToolStripMenuItem.PerformClick()
+            Grid.CurrentCell = Grid.Rows(1).Cells(0)
+            H.Server.PasteToolStripMenuItem.PerformClick()
+            Assert.Equal({"Speed", "Speed1", "Level"}, Names(H))
+
+            Grid.ClearSelection()
+            Grid.Rows(2).Selected = True
+            H.Invoke("DataGridView1_KeyPress", Grid, New KeyPressEventArgs(ChrW(24)))
+            Assert.Equal({"Speed", "Speed1"}, Names(H))
+            Grid.CurrentCell = Grid.Rows(0).Cells(0)
+            H.Invoke("DataGridView1_KeyPress", Grid, New KeyPressEventArgs(ChrW(22)))
+            Assert.Equal({"Level", "Speed", "Speed1"}, Names(H))
+            Grid.ClearSelection()
+            Grid.Rows(1).Selected = True
+            H.Invoke("DataGridView1_KeyPress", Grid, New KeyPressEventArgs(ChrW(3)))
+            Grid.CurrentCell = Grid.Rows(3).Cells(0)
+            H.Invoke("DataGridView1_KeyPress", Grid, New KeyPressEventArgs(ChrW(22)))
+            Assert.Equal({"Level", "Speed", "Speed1", "Speed2"}, Names(H))
+
+            Grid.CurrentCell = Grid.Rows(1).Cells(0)
+            H.Server.Insert.PerformClick()
+            Assert.Equal(6, Grid.RowCount)
+            Assert.Equal("Wrong Adress!", Grid.Rows(1).Cells(0).ErrorText)
+            Grid.ClearSelection()
+            Grid.Rows(1).Selected = True
+            Grid.Rows(2).Selected = True
+            H.Server.DeleteToolStripMenuItem.PerformClick()
+            Assert.Equal({"Level", "Speed1", "Speed2"}, Names(H))
+            Assert.Equal("3", H.Server.TagCount.Text)
+        End Using
+    End Sub
+
+    Private Shared Function Names(ByVal H As Host) As String()
+        Return Enumerable.Range(0, H.Server.DataGridView2.RowCount).Select(Function(i) CStr(H.Server.DataGridView2.Rows(i).Cells(4).Value)).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub FilesNewOpenSaveAndSaveAs()
+        Dim Saved As String = IO.Path.Combine(IO.Path.GetTempPath(), "saved-" & Guid.NewGuid().ToString("N") & ".mpi")
+        Using H As New Host
+            H.Server.SaveButton.PerformClick()
+            Assert.Equal({"GenericErr Project is empty!"}, H.Events.ToArray())
+            H.Load(Net, {"Group 1'Cycle 1"}, Host.Tag("Group 1'Cycle 1", "MW 10", "Speed", "Usigned int16"))
+            H.Server.NewButton.PerformClick()
+            Assert.Equal(0, H.Server.TreeView1.Nodes.Count)
+            Assert.Equal(0, H.Server.DataGridView2.RowCount)
+            Assert.Equal("", H.Server.FileName_)
+
+            H.Load(Net, {"Group 1'Cycle 1"}, Host.Tag("Group 1'Cycle 1", "MW 10", "Speed", "Usigned int16"))
+            H.Server.FileName_ = ""
+            H.Server.StatusStrip_ = False
+            H.Server.DataGridMenu_ = False
+            H.Server.SaveFileDialog1.FileName = Saved
+            H.Press("Save")
+            H.Server.SaveButton.PerformClick()
+            Assert.Equal(Saved, H.Server.FileName_)
+            Dim Lines() As String = IO.File.ReadAllLines(Saved)
+            Assert.Equal({"D¶1¶1¶1¶0¶1¶0¶", "A¶" & Net, "B¶Station 1'Adress 2", "C¶Group 1'Cycle 1",
+                          "Tag¶Station 1'Adress 2¶Group 1¶Cycle 1¶MW 10¶Speed¶Usigned int16¶¶"}, Lines)
+        End Using
+        Using H As New Host
+            H.Server.OpenFileDialog1.FileName = Saved
+            H.Press("Open")
+            H.Server.OpenButton.PerformClick()
+            Assert.Equal(Net, H.Server.NetworkInfo_)
+            Assert.Equal("Speed", H.Server.DataGridView2.Rows(0).Cells(4).Value)
+            Assert.False(H.Server.StatusStrip_)
+            Assert.False(H.Server.DataGridMenu_)
+            Assert.True(H.Server.FileMenu_)
+            H.Server.PollInterval_ = 250
+            H.Server.SaveButton.PerformClick()
+            Assert.Equal("A¶Mpi Net.'0,19200,/dev/ttyUSB89,250,187500,", IO.File.ReadAllLines(Saved)(1))
+        End Using
+    End Sub
 End Class
