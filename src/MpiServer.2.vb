@@ -611,13 +611,15 @@ L1:
         Dim Carpan() As Long = {1000, 60000, 3600000, 86400000}
         Dim Parca() As String = Split(Replace(Deger, "-", ""), AyracTime)
         Dim Saniye() As String = Split(Parca(Parca.Length - 1), ".")
+        Dim Ms As Long
         Dim i As Integer
-        If Saniye.Length > 1 Then ZamanMs = Val(Saniye(1))
+        If Saniye.Length > 1 Then Ms = Val(Saniye(1))
         Parca(Parca.Length - 1) = Saniye(0)
         For i = 0 To Parca.Length - 1
-            ZamanMs = ZamanMs + Val(Parca(Parca.Length - 1 - i)) * Carpan(i)
+            Ms = Ms + Val(Parca(Parca.Length - 1 - i)) * Carpan(i)
         Next
-        If Mid(Deger, 1, 1) = "-" Then ZamanMs = -ZamanMs
+        If Mid(Deger, 1, 1) = "-" Then Ms = -Ms
+        Return Ms
     End Function
 
     Private Sub DisConStrYap()
