@@ -58,6 +58,6 @@ Public Class Plc
         Process.Start("kill", "-CONT " & Socat.Id).WaitForExit()
         If Not Socat.HasExited Then Socat.Kill()
         Socat.WaitForExit(2000)
-        If File.Exists(Port) Then File.Delete(Port)
+        File.Delete(Port)
     End Sub
 End Class
