@@ -220,7 +220,8 @@ XXX:
                             If SiArr(4) = True And SiArr(5) = False Then SiSayi = 100
                             If SiArr(4) = False And SiArr(5) = True Then SiSayi = 1000
                             If SiArr(4) = True And SiArr(5) = True Then SiSayi = 10000
-                            SiPr = Hex(Tmp(3))
+                            ' Bit 4 set keeps Hex at two digits, so Mid takes the low nibble on every base.
+                            SiPr = Hex(Tmp(3) Or &H10)
                             SiPr = Mid(SiPr, 2, 1)
                             If Tmp(2) < 16 Then SiPr = SiPr & Chr(48)
                             SiPr = SiPr & Hex(Tmp(2))

@@ -67,7 +67,7 @@ Public Class ExchangeTests
 
     <Fact>
     Public Sub CyclicReadingDecodesEveryTypeInEveryArea()
-        Using P As New Plc("DB1:0=04D24120000005232150059707C002B32C952EE00000FFFFFFFE1085",
+        Using P As New Plc("DB1:0=04D24120000005232150059707C002B32C952EE00000FFFFFFFE10850050",
                            "M:0=05C8 M:10=A100 I:0=FF38 Q:0=10"),
               H As New Host
             H.Load(P.Network(20), {G1, G2},
@@ -87,12 +87,13 @@ Public Class ExchangeTests
                    Host.Tag(G2, "MB 1", "Small", "Signed int8"),
                    Host.Tag(G2, "MW 10", "NotBcd", "Counter"),
                    Host.Tag(G2, "IW 0", "Input", "Signed int16"),
-                   Host.Tag(G2, "QB 0", "Output", "Usigned int8"))
+                   Host.Tag(G2, "QB 0", "Output", "Usigned int8"),
+                   Host.Tag(G2, "DB1.DBW 28", "S5Fine", "Simatic Time"))
             H.Server.Connect_ = True
             Connected(H)
             Dim Expected() As String = {"0 1234", "1 10", "2 523", "3 0:2:30.0", "4 1:2:3:4.0", "5 12:34:56.789",
                                         "6 11/9/2022", "7 -2", "8 16", "9 -123", "10 True", "11 False", "12 True",
-                                        "13 -56", "15 -200", "16 16"}
+                                        "13 -56", "15 -200", "16 16", "17 0:0:0.500"}
             Assert.True(H.Pump(8000, Function() Expected.All(Function(v) H.Has("ReadValue_ " & v)) And H.Has("ReadErr_ 14")), String.Join("|", H.Events))
             Assert.Equal("1234", H.Server.DataGridView1.Rows(0).Cells(3).Value)
             Assert.Equal("-123", H.Server.DataGridView1.Rows(9).Cells(3).Value)
@@ -131,6 +132,7 @@ Public Class ExchangeTests
             {"DB1.DBD 14", "Floatpoint", "2.5", "write DB1:14=40200000", "2.5"},
             {"DB1.DBW 18", "Counter", "523", "write DB1:18=0523", "523"},
             {"DB1.DBW 20", "Simatic Time", "0:2:30", "write DB1:20=2150", "0:2:30.0"},
+            {"DB1.DBW 34", "Simatic Time", "0:0:0.5", "write DB1:34=0050", "0:0:0.500"},
             {"DB1.DBD 22", "Time", "1:2:3:4.5", "write DB1:22=059707C5", "1:2:3:4.5"},
             {"DB1.DBD 26", "Time Of Day", "12:34:56.789", "write DB1:26=02B32C95", "12:34:56.789"},
             {"DB1.DBW 30", "Date", "11/9/2022", "write DB1:30=2EE0", "11/9/2022"},
