@@ -412,9 +412,11 @@ Basa:
     Private Sub DeleteGroup_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeleteGroup.Click
         DataGridView1.Rows.Clear()
         ' The group's rows are dropped while its node text can still be read. After Remove the
-        ' tree selects another node.
+        ' tree selects another node; when it selects none, the group's station is selected.
         GroupGotur(TreeView1.SelectedNode.Text)
+        Dim Station As TreeNode = TreeView1.SelectedNode.Parent
         TreeView1.SelectedNode.Remove()
+        If TreeView1.SelectedNode Is Nothing Then TreeView1.SelectedNode = Station
         ' If the tree then selected a station, its tags are shown with the first three columns
         ' read-only.
         If TreeView1.SelectedNode.Level = 1 Then

@@ -156,10 +156,14 @@ Public Class EditingTests
             Assert.Equal("Cycle 5000", H.Server.DataGridView2.Rows(0).Cells(2).Value)
             Assert.Equal(5000, H.Server.GroupCycle_("Fast"))
 
-            H.Click(Group)
+            ' The station's last group: the station is then selected and its tags shown.
+            H.Click(Station(H).Nodes(1))
             H.Server.DeleteGroup.PerformClick()
             Assert.Equal(1, Station(H).Nodes.Count)
-            Assert.Equal(0, H.Server.DataGridView2.RowCount)
+            Assert.Same(Station(H), H.Server.TreeView1.SelectedNode)
+            Assert.Equal(1, H.Server.DataGridView2.RowCount)
+            Assert.Equal(1, H.Server.DataGridView1.RowCount)
+            Assert.Equal("Speed", H.Server.DataGridView1.Rows(0).Cells(1).Value)
         End Using
     End Sub
 
