@@ -12,7 +12,7 @@ Public Class HostForm
         ClientSize = New Size(700, 420)
         Server.Dock = DockStyle.Fill
         Controls.Add(Server)
-        Server.LoadSettings_ = ProjectFile
+        AddHandler Load, Sub() Server.LoadSettings_ = ProjectFile
     End Sub
 
     <STAThread()> _
