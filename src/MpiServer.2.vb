@@ -584,18 +584,15 @@ L1:
         If Tip = "Boolean" Then
             S7BasYap(5, 5, 1)
             S7AdresYap(Satır, 1, BitAdres + Val(DataGridView2.Rows(Satır).Cells(12).Value))
-            KaydırYaz(31, 0)
-            KaydırYaz(32, 3)
-            KaydırYaz(33, 0)
-            KaydırYaz(34, 1)
         Else
             S7BasYap(5, 4 + BeklenenByt_, 2)
             S7AdresYap(Satır, BeklenenByt_, BitAdres)
-            KaydırYaz(31, 0)
-            KaydırYaz(32, 4)
-            KaydırYaz(33, 0)
-            KaydırYaz(34, BeklenenByt_ * 8)
         End If
+        ' The data item: 00, its transport size (03 bit, 04 bytes) and its length in bits.
+        KaydırYaz(31, 0)
+        KaydırYaz(32, If(Tip = "Boolean", 3, 4))
+        KaydırYaz(33, 0)
+        KaydırYaz(34, If(Tip = "Boolean", 1, BeklenenByt_ * 8))
         For i = 0 To BeklenenByt_ - 1
             KaydırYaz(35 + i, Bytes(BeklenenByt_ - 1 - i))
         Next
