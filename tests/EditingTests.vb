@@ -167,13 +167,6 @@ Public Class EditingTests
         End Using
     End Sub
 
-    Private Shared Sub Type(ByVal Grid As DataGridView, ByVal Row As Integer, ByVal Col As Integer, ByVal Text As String)
-        Grid.CurrentCell = Grid.Rows(Row).Cells(Col)
-        Grid.BeginEdit(True)
-        Grid.EditingControl.Text = Text
-        Grid.EndEdit()
-    End Sub
-
     <Fact>
     Public Sub GroupGridNormalisesFillsAndMarksTags()
         Using H As New Host
@@ -182,15 +175,15 @@ Public Class EditingTests
             H.Click(Station(H).Nodes(0), MouseButtons.Left)
             Assert.True(Grid.AllowUserToAddRows)
             For Each Address As String In {"mw12", "db1.dbx0.1", "xx5", "ib3", "qd4", "m1.2"}
-                Type(Grid, Grid.RowCount - 1, 0, Address)
+                Host.Type(Grid, Grid.RowCount - 1, 0, Address)
             Next
-            Type(Grid, 5, 1, "Flags")
+            Host.Type(Grid, 5, 1, "Flags")
             Assert.Equal("Same Tag name detection!", Grid.Rows(5).Cells(1).ErrorText)
-            Type(Grid, 5, 1, "Speed")
-            Type(Grid, 6, 1, "a,b")
-            Type(Grid, 4, 4, "300")
+            Host.Type(Grid, 5, 1, "Speed")
+            Host.Type(Grid, 6, 1, "a,b")
+            Host.Type(Grid, 4, 4, "300")
             Grid.Rows(2).Cells(2).Value = "Usigned int16"
-            Type(Grid, 3, 4, "")
+            Host.Type(Grid, 3, 4, "")
             ' Another node and back: the rows are kept and checked again.
             H.Click(Station(H).Nodes(1), MouseButtons.Left)
             Assert.Equal(1, Grid.RowCount - 1)

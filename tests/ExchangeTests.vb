@@ -162,14 +162,10 @@ Public Class ExchangeTests
             H.Load(P.Network(20), {G1}, Host.Tag(G1, "DB1.DBW 0", "Speed", "Usigned int16"))
             H.Server.Connect_ = True
             Connected(H)
-            Dim Node As TreeNode = H.Server.TreeView1.Nodes(0).Nodes(0).Nodes(0)
-            H.Invoke("TreeView1_MouseUp", H.Server.TreeView1, New MouseEventArgs(MouseButtons.Left, 1, Node.Bounds.X + 5, Node.Bounds.Y + 5, 0))
+            H.Click(H.Server.TreeView1.Nodes(0).Nodes(0).Nodes(0), MouseButtons.Left)
             Dim Grid As DataGridView = H.Server.DataGridView1
             Assert.Equal(1, Grid.RowCount)
-            Grid.CurrentCell = Grid.Rows(0).Cells(4)
-            Grid.BeginEdit(True)
-            Grid.EditingControl.Text = "777"
-            Grid.EndEdit()
+            Host.Type(Grid, 0, 4, "777")
             Assert.True(H.Pump(5000, Function() P.Has("write DB1:0=0309") And H.Has("ReadValue_ 0 777")), String.Join("|", P.Writes) & " / " & String.Join("|", H.Events))
             Assert.Equal("777", Grid.Rows(0).Cells(3).Value)
         End Using

@@ -42,6 +42,14 @@ Public Class Host
         Server.GroupMenu.Close()
     End Sub
 
+    ''' <summary>Types a text into a grid cell as a user does, through its editing control.</summary>
+    Public Shared Sub Type(ByVal Grid As DataGridView, ByVal Row As Integer, ByVal Col As Integer, ByVal Text As String)
+        Grid.CurrentCell = Grid.Rows(Row).Cells(Col)
+        Grid.BeginEdit(True)
+        Grid.EditingControl.Text = Text
+        Grid.EndEdit()
+    End Sub
+
     ''' <summary>Answers the next dialog or message box: Handle gets each other form shown and says
     ''' whether it has answered it.</summary>
     Public Sub Answer(ByVal Handle As Func(Of Form, Boolean))

@@ -63,14 +63,8 @@ Public Class HostSurfaceTests
             H.Server.NotAvailableTagName({"Tag_7", "Motor"})
             Dim Grid As DataGridView = H.Server.DataGridView1
             H.Click(H.Server.TreeView1.Nodes(0).Nodes(0).Nodes(0), MouseButtons.Left)
-            Grid.CurrentCell = Grid.Rows(2).Cells(0)
-            Grid.BeginEdit(True)
-            Grid.EditingControl.Text = "mb4"
-            Grid.EndEdit()
-            Grid.CurrentCell = Grid.Rows(0).Cells(1)
-            Grid.BeginEdit(True)
-            Grid.EditingControl.Text = "Motor"
-            Grid.EndEdit()
+            Host.Type(Grid, 2, 0, "mb4")
+            Host.Type(Grid, 0, 1, "Motor")
             Assert.Equal("Tag_8", Grid.Rows(2).Cells(1).Value)
             Assert.Equal("Same Tag name detection!", Grid.Rows(0).Cells(1).ErrorText)
         End Using
