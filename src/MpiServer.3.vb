@@ -579,10 +579,6 @@ Partial Public Class MpiServer
       wait += 1
       If wait < 3 Then GoTo GoEnd
       SerialPort1.Write(DLE)
-      YazVar(YazSıra) = False
-      YazRowNo(YazSıra) = -1
-      If YazVar(YazSıra + 1) = True Then YazSıra += 1 Else YazSıra = 0
-      If YazSıra >= YazVar.Length Then YazSıra = 0
 
       If SenkronBlok = False Then
         If Senkron(YazRowNo(YazSıra)) > -1 Then
@@ -593,6 +589,10 @@ Partial Public Class MpiServer
       RaiseEvent SetErr_(Me, YazRowNo(YazSıra))
       RaiseEvent ReadValue_(Me, YazRowNo(YazSıra), DataGridView2.Rows(YazRowNo(YazSıra)).Cells(6).Value)
       ReadValueBlok(YazRowNo(YazSıra)) = True
+      YazVar(YazSıra) = False
+      YazRowNo(YazSıra) = -1
+      If YazVar(YazSıra + 1) = True Then YazSıra += 1 Else YazSıra = 0
+      If YazSıra >= YazVar.Length Then YazSıra = 0
       ConnectStrYap()
       SerialPort1.Write(STX)
       Byte_ = 0
