@@ -190,6 +190,24 @@ Public Class ExchangeTests
     End Sub
 
     <Fact>
+    Public Sub StalledWriteReplyIsReportedForItsRowAndTheNextWriteGoesThrough()
+        Using P As New Plc("DB1:0=000100020003"), H As New Host
+            H.Load(P.Network(20), {G1}, Host.Tag(G1, "DB1.DBW 0", "A", "Usigned int16"), Host.Tag(G1, "DB1.DBW 2", "B", "Usigned int16"), Host.Tag(G1, "DB1.DBW 4", "C", "Usigned int16"))
+            H.Server.Connect_ = True
+            Connected(H)
+            Assert.True(H.Pump(3000, Function() H.Has("ReadValue_ 2 3")))
+            H.Events.Clear()
+            P.StallWrite = True
+            H.Server.Value_(1) = "77"
+            Assert.True(H.Pump(8000, Function() H.Has("SetErr_ 1")), String.Join("|", H.Events))
+            Assert.Contains("ReadValue_ 1 2", H.Events)
+            Assert.DoesNotContain(H.Events, Function(e) e = "SetErr_ 0" Or e = "SetErr_ 2")
+            H.Server.Value_(2) = "88"
+            Assert.True(H.Pump(8000, Function() P.Has("write DB1:4=0058") And H.Has("ReadValue_ 2 88")), String.Join("|", P.Writes) & " / " & String.Join("|", H.Events))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SilentAdapterTimesOutAndDisconnects()
         Using P As New Plc("DB1:0=04D2"), H As New Host
             H.Load(P.Network(20), {G1}, Host.Tag(G1, "DB1.DBW 0", "Speed", "Usigned int16"))
