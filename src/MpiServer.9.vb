@@ -124,8 +124,9 @@ L0:
     ''' whatever was already added, and raises GenericErr_.
     ''' </summary>
     Private Sub KayitGetir()
+        Dim Reader As StreamReader
         Try
-            Dim Reader As StreamReader, Okunan As String, Dizi() As String, Top As Integer, Salt As Integer
+            Dim Okunan As String, Dizi() As String, Top As Integer, Salt As Integer
             Dim loc As Point
             Acılıs()
             If My.Computer.FileSystem.FileExists(FileName_) Then
@@ -203,6 +204,7 @@ L0:
                     If Dizi(0) = "A" Then
                         TreeView1.Nodes.Add(Dizi(1))
                         Top += 1
+                        Salt = 0
                     End If
                     If Dizi(0) = "B" Then
                         TreeView1.Nodes(Top - 1).Nodes.Add(Dizi(1))
@@ -228,6 +230,7 @@ L0:
                 Reader.Close()
             End If
         Catch ex As Exception
+            If Reader IsNot Nothing Then Reader.Close()
             RaiseEvent GenericErr_(Me, "File Load Error:" + ex.Message)
         End Try
         ' Closes VB runtime file number 1 if it is open. Any error here is ignored.

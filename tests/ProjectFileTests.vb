@@ -30,6 +30,19 @@ Public Class ProjectFileTests
     End Sub
 
     <Fact>
+    Public Sub EachNetworkKeepsItsOwnStationsAndGroups()
+        Dim Source As String = Path.GetTempFileName()
+        File.WriteAllLines(Source, {"D¶1¶1¶1¶1¶1¶1¶", "A¶Mpi Net.'0,19200,/dev/ttyUSB89,100,187500", "B¶Station 1'Adress 2", "C¶Group 1'Cycle 1",
+                                    "A¶Mpi Net.'1,19200,/dev/ttyUSB88,100,187500", "B¶Station 2'Adress 3", "C¶Group 2'Cycle 1"}, System.Text.Encoding.UTF8)
+        Using H As New Host
+            H.Server.LoadSettings_ = Source
+            Assert.Empty(H.Events)
+            Assert.Equal("Group 1'Cycle 1", H.Server.TreeView1.Nodes(0).Nodes(0).Nodes(0).Text)
+            Assert.Equal("Group 2'Cycle 1", H.Server.TreeView1.Nodes(1).Nodes(0).Nodes(0).Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MissingFileRaisesFileNotFound()
         Using H As New Host
             H.Server.LoadSettings_ = Path.Combine(Path.GetTempPath(), "no-such-project.mpi")
