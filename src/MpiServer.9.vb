@@ -325,6 +325,9 @@ L0:
             End If
         End Get
         Set(ByVal vValue As String)
+            If TagId > DataGridView2.RowCount - 1 Then
+                GoTo Hata
+            End If
             ' When the write is refused, ReadValue_ returns the current cell 6 value so the caller
             ' can show it again.
             If Connect_ = False Then
@@ -333,9 +336,6 @@ L0:
                 If vValue = "" Then
                     RaiseEvent ReadValue_(Me, TagId, DataGridView2.Rows(TagId).Cells(6).Value)
                     Exit Property
-                End If
-                If TagId > DataGridView2.RowCount - 1 Then
-                    GoTo Hata
                 End If
                 ' On success the converted value Ret_Sayi goes into cell 7 and the write is
                 ' queued.
@@ -361,6 +361,8 @@ L0:
                             If SonBulunan = -1 Then
                                 YazYerBul(TagId)
                             End If
+                        Else
+                            YazYerBul(TagId)
                         End If
                     End If
                     Exit Property

@@ -157,6 +157,29 @@ Public Class ExchangeTests
     End Sub
 
     <Fact>
+    Public Sub EveryWriteLandsWhileTheQueueWalksToItsLastSlotAndWraps()
+        ' Three tags have 104 write slots. Each tag is written again once its last write has landed,
+        ' while that slot is still in hand, so the queue walks to its last slot, then on from slot 0.
+        Using P As New Plc(), H As New Host
+            H.Load(P.Network(20), {G1}, Host.Tag(G1, "DB1.DBW 0", "A", "Usigned int16"), Host.Tag(G1, "DB1.DBW 2", "B", "Usigned int16"), Host.Tag(G1, "DB1.DBW 4", "C", "Usigned int16"))
+            ' The queue never empties, so no idle gap re-arms the time-out: the port's DataReceived,
+            ' which Mono never raises, is raised here whenever bytes wait.
+            Dim Port As New Timer With {.Interval = 5}
+            AddHandler Port.Tick, Sub() If H.Server.SerialPort1.IsOpen AndAlso H.Server.SerialPort1.BytesToRead > 0 Then H.Invoke("SerialPort1_DataReceived", H.Server.SerialPort1, Nothing)
+            Port.Start()
+            H.Server.Connect_ = True
+            Connected(H)
+            For n As Integer = 0 To 110
+                Dim Landed As Integer = n - 2
+                Assert.True(H.Pump(3000, Function() P.Writes.Count >= Landed), n & ": " & String.Join("|", P.Writes))
+                H.Server.Value_(n Mod 3) = n + 1
+            Next
+            Assert.True(H.Pump(3000, Function() P.Has("write DB1:4=006F") And P.Writes.Count = 111), String.Join("|", P.Writes))
+            Port.Stop()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub WriteValueTypedIntoTheGroupGridReachesThePlc()
         Using P As New Plc("DB1:0=0001"), H As New Host
             H.Load(P.Network(20), {G1}, Host.Tag(G1, "DB1.DBW 0", "Speed", "Usigned int16"))
