@@ -269,6 +269,7 @@ Basa:
         ' Only the name part is replaced; the "Adress N" suffix is kept.
         TreeView1.SelectedNode.Text = StationName.Text & "'" & son(1)
         IstasyonChange(TreeView1.SelectedNode.Text)
+        NodeOld_ = TreeView1.SelectedNode.Text
 
     End Sub
 
@@ -285,6 +286,7 @@ Basa:
         son = Split(TreeView1.SelectedNode.Text, "'")
         TreeView1.SelectedNode.Text = StationName.Text & "'" & son(1)
         IstasyonChange(TreeView1.SelectedNode.Text)
+        NodeOld_ = TreeView1.SelectedNode.Text
     End Sub
 
 
@@ -337,6 +339,7 @@ Basa:
         ' with the node.
         TreeView1.SelectedNode.Text = son(0) & "'" & "Adress " & StationAdr.Text
         IstasyonChange(TreeView1.SelectedNode.Text)
+        NodeOld_ = TreeView1.SelectedNode.Text
         NetPropertDoldur()
     End Sub
 
@@ -357,6 +360,7 @@ Basa:
         son = Split(TreeView1.SelectedNode.Text, "'")
         TreeView1.SelectedNode.Text = son(0) & "'" & "Adress " & StationAdr.Text
         IstasyonChange(TreeView1.SelectedNode.Text)
+        NodeOld_ = TreeView1.SelectedNode.Text
         NetPropertDoldur()
     End Sub
 

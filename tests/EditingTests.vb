@@ -97,6 +97,10 @@ Public Class EditingTests
             H.Invoke("StationName_KeyDown", Name, New KeyEventArgs(Keys.Enter))
             Assert.Equal("Press'Adress 2", Station(H).Text)
             Assert.Equal("Press'Adress 2", H.Server.DataGridView2.Rows(0).Cells(0).Value)
+            ' A second rename, with the station still selected, takes its tags along too.
+            Name.Text = "Line"
+            H.Invoke("StationName_KeyDown", Name, New KeyEventArgs(Keys.Enter))
+            Assert.Equal("Line'Adress 2", H.Server.DataGridView2.Rows(0).Cells(0).Value)
 
             H.Click(Station(H))
             Adress.Text = "300"
@@ -108,9 +112,12 @@ Public Class EditingTests
             Adress.Text = "12"
             H.Invoke("StationAdr_Validated", Adress, EventArgs.Empty)
             Assert.Equal(Color.LightGreen, Adress.BackColor)
-            Assert.Equal("Press'Adress 12", Station(H).Text)
-            Assert.Equal("Press'Adress 12", H.Server.DataGridView2.Rows(0).Cells(0).Value)
+            Assert.Equal("Line'Adress 12", Station(H).Text)
+            Assert.Equal("Line'Adress 12", H.Server.DataGridView2.Rows(0).Cells(0).Value)
             Assert.Equal(12, H.Server.StationAdress_)
+            Adress.Text = "13"
+            H.Invoke("StationAdr_KeyDown", Adress, New KeyEventArgs(Keys.Enter))
+            Assert.Equal("Line'Adress 13", H.Server.DataGridView2.Rows(0).Cells(0).Value)
 
             H.Server.TreeView1.Nodes(0).Nodes.Clear()
             H.Click(H.Server.TreeView1.Nodes(0))
