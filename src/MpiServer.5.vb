@@ -466,7 +466,7 @@ Basa:
         If integer_kontrol("Usigned int16", CycleSec.Text) = False Then
             Exit Sub
         End If
-        If CycleSec.Text < 1 Or CycleSec.Text > 100 Then
+        If CycleSec.Text < 1 Or CycleSec.Text > 10000 Then
             CycleSec.BackColor = Color.Salmon
             Exit Sub
         End If
