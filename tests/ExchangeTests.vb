@@ -160,11 +160,10 @@ Public Class ExchangeTests
     Public Sub EveryWriteLandsWhileTheQueueWalksToItsLastSlotAndWraps()
         ' Three tags have 104 write slots. Each tag is written again once its last write has landed,
         ' while that slot is still in hand, so the queue walks to its last slot, then on from slot 0.
-        Using P As New Plc(), H As New Host
+        Using P As New Plc(), H As New Host, Port As New Timer With {.Interval = 5}
             H.Load(P.Network(20), {G1}, Host.Tag(G1, "DB1.DBW 0", "A", "Usigned int16"), Host.Tag(G1, "DB1.DBW 2", "B", "Usigned int16"), Host.Tag(G1, "DB1.DBW 4", "C", "Usigned int16"))
             ' The queue never empties, so no idle gap re-arms the time-out: the port's DataReceived,
             ' which Mono never raises, is raised here whenever bytes wait.
-            Dim Port As New Timer With {.Interval = 5}
             AddHandler Port.Tick, Sub() If H.Server.SerialPort1.IsOpen AndAlso H.Server.SerialPort1.BytesToRead > 0 Then H.Invoke("SerialPort1_DataReceived", H.Server.SerialPort1, Nothing)
             Port.Start()
             H.Server.Connect_ = True
@@ -175,7 +174,6 @@ Public Class ExchangeTests
                 H.Server.Value_(n Mod 3) = n + 1
             Next
             Assert.True(H.Pump(3000, Function() P.Has("write DB1:4=006F") And P.Writes.Count = 111), String.Join("|", P.Writes))
-            Port.Stop()
         End Using
     End Sub
 
