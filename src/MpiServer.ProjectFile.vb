@@ -1,7 +1,5 @@
 Imports System.IO
 Imports System.Text
-Imports MpiServer.Enums
-Imports MpiServer.NetServer
 
 Partial Public Class MpiServer
     Inherits System.Windows.Forms.UserControl

@@ -1,6 +1,5 @@
 Imports System.Xml.XPath
 Imports System.Data.OleDb
-Imports MpiServer.DataBase_Fonks
 
 
 Partial Public Class MpiServer

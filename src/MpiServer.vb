@@ -1,4 +1,3 @@
-Imports MpiGroupCfg
 Imports System.IO.Ports
 Imports System.ComponentModel
 Imports System.Runtime.InteropServices
