@@ -97,7 +97,7 @@ Partial Public Class MpiServer
     Private Sub ReadValue()
         Dim Tmp(3) As Byte
         Dim Tmp_ As Integer
-        Dim Tmp_i As UInt16 = 10000, Tmp_i_ As UInt16
+        Dim Tmp_i As UInt16 = 10000
         Dim Tmp_s As String
         Dim Offset As Byte
         Dim Nihai_ As Byte
@@ -105,7 +105,6 @@ Partial Public Class MpiServer
         Dim BitArrayVal As Collections.BitArray
         Dim Bytes() As Byte
         Dim SiPr As Integer
-        Dim SiEd As Integer
         Dim SiArr As System.Collections.BitArray
         Dim SiVal() As Byte
         Dim SiSayi As Integer
@@ -116,7 +115,6 @@ Partial Public Class MpiServer
 
             Dim YeniByt As UInt16 = 0
 
-            ReDim Tmp(3)
             If (Connection_ = False) Then
                 RaiseEvent Connected_(Me, True)
                 Connection_ = True
@@ -267,7 +265,7 @@ XXX:
                             ' this fixed base date, but YeniByt still advances by 4.
                             Dim dtBaslangic As New Date(627667488000000000)
                             dtBaslangic = dtBaslangic.AddDays(BitConverter.ToUInt16(Tmp, 2))
-                            Tmp_s = dtBaslangic.ToShortDateString.ToString
+                            Tmp_s = dtBaslangic.ToShortDateString
                             YeniByt = YeniByt + 4
                         End If
                     End If
