@@ -24,7 +24,7 @@ Partial Public Class MpiServer
         ' Every connect starts the counter from 20, so MpiConnect always raises it to 21 before
         ' building the frame.
         PokeNo_ = 20
-        Ayrac = CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator.ToString
+        Ayrac = CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
         AyracTime = CultureInfo.CurrentCulture.DateTimeFormat.TimeSeparator
         DataGridView1.RowHeadersWidth = 50
     End Sub

@@ -233,10 +233,7 @@ L0:
         End Try
         ' Closes VB runtime file number 1 if it is open. Any error here is ignored.
         Try
-            Dim DosyaNo() As Integer
-            ReDim DosyaNo(0)
-            DosyaNo(0) = 1
-            FileClose(DosyaNo)
+            FileClose(1)
         Catch ex As Exception
 
         End Try

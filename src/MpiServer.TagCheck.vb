@@ -13,7 +13,6 @@ Partial Public Class MpiServer
     ''' Tag_1. Names like "Tag_x" are ignored.
     ''' </summary>
     Public Function TagNameBul()
-        Dim Tag_No As String
         Dim Tag_No_Grid1, Tag_No_Grid2, Tag_No_NotAva As Integer
         Dim T_Temp As String
         For i As Integer = 0 To DataGridView1.RowCount - 1
@@ -45,9 +44,9 @@ Partial Public Class MpiServer
 
         For i As Integer = 0 To NotAvaTagName.Count - 1
             If NotAvaTagName(i) <> "" Then
-                If NotAvaTagName(i).ToString.StartsWith("Tag_") Then
-                    If NotAvaTagName(i).ToString.Length > 4 Then
-                        T_Temp = Mid(NotAvaTagName(i), 5, NotAvaTagName(i).ToString.Length - 4)
+                If NotAvaTagName(i).StartsWith("Tag_") Then
+                    If NotAvaTagName(i).Length > 4 Then
+                        T_Temp = Mid(NotAvaTagName(i), 5, NotAvaTagName(i).Length - 4)
                         If IsNumeric(T_Temp) Then
                             If T_Temp > Tag_No_NotAva Then Tag_No_NotAva = T_Temp
                         End If
@@ -60,18 +59,15 @@ Partial Public Class MpiServer
         ' On a tie the DataGridView1 value wins, but the result is the same number either way.
         If Tag_No_Grid1 >= Tag_No_Grid2 Then
             If Tag_No_Grid1 >= Tag_No_NotAva Then
-                Tag_No = "Tag_" & Tag_No_Grid1 + 1
-                Return Tag_No
+                Return "Tag_" & Tag_No_Grid1 + 1
             End If
         End If
         If Tag_No_Grid2 >= Tag_No_Grid1 Then
             If Tag_No_Grid2 >= Tag_No_NotAva Then
-                Tag_No = "Tag_" & Tag_No_Grid2 + 1
-                Return Tag_No
+                Return "Tag_" & Tag_No_Grid2 + 1
             End If
         End If
-        Tag_No = "Tag_" & Tag_No_NotAva + 1
-        Return Tag_No
+        Return "Tag_" & Tag_No_NotAva + 1
     End Function
 
     ''' <summary>

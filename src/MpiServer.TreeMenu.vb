@@ -56,9 +56,7 @@ Partial Public Class MpiServer
         NetProperties.ComboBox1.Items.Clear()
         Dim port, deger As String
         For Each port In System.IO.Ports.SerialPort.GetPortNames()
-            Dim garnitür As String
-            garnitür = port
-            NetProperties.ComboBox1.Items.Add(garnitür.ToString)
+            NetProperties.ComboBox1.Items.Add(port)
         Next
 
         NetProperties.NumericUpDown1.Value = 0
@@ -113,9 +111,7 @@ Partial Public Class MpiServer
         NetProperties.ComboBox1.Items.Clear()
 
         For Each port In System.IO.Ports.SerialPort.GetPortNames()
-            Dim garnitür As String
-            garnitür = port
-            NetProperties.ComboBox1.Items.Add(garnitür.ToString)
+            NetProperties.ComboBox1.Items.Add(port)
         Next
 
 

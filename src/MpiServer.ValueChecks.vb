@@ -328,9 +328,7 @@ Devam1:
             Try
                 ' Only the time of day of the parsed value is used; the date part is dropped.
                 Dim date1 As Date = CDate(textt)
-                Dim Zaman1 As New TimeSpan
-                Zaman1 = date1.TimeOfDay
-                If S5Time(Zaman1.TotalMilliseconds) = True Then
+                If S5Time(date1.TimeOfDay.TotalMilliseconds) = True Then
                     Return (True)
                 Else
                     Return (False)
