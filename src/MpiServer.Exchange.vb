@@ -116,7 +116,7 @@ Partial Public Class MpiServer
           If Byte_ >= 6 Then
             ' Only a buffer shorter than 12 characters is checked as a 6-byte
             ' SOH/EOT/?/DLE/ETX/BCC frame. A longer buffer is accepted without checks, and the
-            ' jump to 1000 discards the rest of it.
+            ' jump to StallCheck discards the rest of it.
             If Read_Buffer.Length < 12 Then
               If Asc(SOH) <> Byt_Rcv_(0) Then GoTo GoError
               If Asc(EOT) <> Byt_Rcv_(1) Then GoTo GoError
@@ -133,7 +133,7 @@ Partial Public Class MpiServer
               SerialPort1.Write(STX)
               Byte_ = 0
               Step_ += 1
-              GoTo 1000
+              GoTo StallCheck
             End If
           End If
 
@@ -200,7 +200,7 @@ Partial Public Class MpiServer
           SerialPort1.Write(STX)
           Byte_ = 0
           Step_ += 1
-          GoTo 1000
+          GoTo StallCheck
         Case Is = 11
           If N <> DLE Then GoTo GoError
 
@@ -569,7 +569,7 @@ Partial Public Class MpiServer
       End Select
 
     Next
-1000:
+StallCheck:
 
     ' The timeouts below apply only on ticks with no new data.
     If RcvCnt > 0 Then GoTo GoEnd

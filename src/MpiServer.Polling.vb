@@ -152,15 +152,15 @@ Partial Public Class MpiServer
                     ' Consecutive Boolean rows with equal cells 1, 9, 10 and 11 and a bit index in
                     ' cells(12) take their bits from the same byte, so YeniByt is not advanced.
                     If (DataGridView2.RowCount - 1 >= (RowNo_ + 1)) Then
-                        If (DataGridView2.Rows(RowNo_).Cells(11).Value <> DataGridView2.Rows(RowNo_ + 1).Cells(11).Value) Then GoTo XXX
-                        If (DataGridView2.Rows(RowNo_ + 1).Cells(12).Value = "") Then GoTo XXX
-                        If (DataGridView2.Rows(RowNo_).Cells(9).Value <> DataGridView2.Rows(RowNo_ + 1).Cells(9).Value) Then GoTo XXX
-                        If (DataGridView2.Rows(RowNo_).Cells(10).Value <> DataGridView2.Rows(RowNo_ + 1).Cells(10).Value) Then GoTo XXX
-                        If (DataGridView2.Rows(RowNo_).Cells(1).Value <> DataGridView2.Rows(RowNo_ + 1).Cells(1).Value) Then GoTo XXX
-                        GoTo XXY
+                        If (DataGridView2.Rows(RowNo_).Cells(11).Value <> DataGridView2.Rows(RowNo_ + 1).Cells(11).Value) Then GoTo NextByte
+                        If (DataGridView2.Rows(RowNo_ + 1).Cells(12).Value = "") Then GoTo NextByte
+                        If (DataGridView2.Rows(RowNo_).Cells(9).Value <> DataGridView2.Rows(RowNo_ + 1).Cells(9).Value) Then GoTo NextByte
+                        If (DataGridView2.Rows(RowNo_).Cells(10).Value <> DataGridView2.Rows(RowNo_ + 1).Cells(10).Value) Then GoTo NextByte
+                        If (DataGridView2.Rows(RowNo_).Cells(1).Value <> DataGridView2.Rows(RowNo_ + 1).Cells(1).Value) Then GoTo NextByte
+                        GoTo RowDecoded
 
                     End If
-XXX:
+NextByte:
                     YeniByt = YeniByt + 1
 
                 ElseIf DataGridView2.Rows(RowNo_).Cells(5).Value = "Usigned int8" Then
@@ -192,7 +192,7 @@ XXX:
                             ' The row's two bytes are passed over, so the next row is read from its own.
                             Err_ = True
                             YeniByt = YeniByt + 2
-                            GoTo XXY
+                            GoTo RowDecoded
                         End If
 
                         If Tmp(2) < 16 Then Tmp_ = Tmp_ & Chr(48)
@@ -271,7 +271,7 @@ XXX:
                     End If
                 End If
 
-XXY:
+RowDecoded:
 
                 DataGridView2.Rows(RowNo_).HeaderCell.Value = QueryNo.ToString
 
@@ -296,7 +296,7 @@ XXY:
                             Tmp_ = Array.IndexOf(YazRowNo, RowNo_)
                             If (Tmp_ > -1) Then
                                 If YazVar(Tmp_) = True Then
-                                    GoTo XXZ
+                                    GoTo ShowRow
                                 Else
                                     YazRowNo(Tmp_) = -1
                                 End If
@@ -321,7 +321,7 @@ XXY:
                     End If
                 End If
 
-XXZ:
+ShowRow:
                 ' Senkron maps a DataGridView2 row to the displayed DataGridView1 row, or -1 if
                 ' that row is not shown. Salmon marks a failed read and is cleared on the next
                 ' good one.
@@ -407,11 +407,11 @@ XXZ:
         For cnt = 0 To GroupCnt - 1
             If RowNo_ = GroupFirstRow(cnt) Then
                 GroupCycCnt = GroupCycCnt + 1
-                GoTo XXA
+                GoTo NextGroup
             End If
         Next
         Exit Sub
-XXA:
+NextGroup:
         Dim Group_Sec As String
 
         Do
@@ -543,7 +543,7 @@ XXA:
         If TreeView1.Nodes.Count < 1 Then Exit Sub
 
         ' While connected, the previous node's grid is not read back.
-        If Connect.Enabled = False Then GoTo XXZ
+        If Connect.Enabled = False Then GoTo FillGrid
         Dim I, J, K As Integer
         For I = 0 To TreeView1.Nodes.Count - 1
             For J = 0 To TreeView1.Nodes(I).Nodes.Count - 1
@@ -554,14 +554,14 @@ XXA:
                     If TreeView1.Nodes(I).Nodes(J).Nodes(K).Text = NodeOld_ Then
                         GroupGotur(NodeOld_)
 
-                        GoTo XXZ
+                        GoTo FillGrid
                     End If
                 Next
             Next
         Next
         ValueGotur()
 
-XXZ:
+FillGrid:
 
         DataGridView1.Rows.Clear()
 

@@ -360,7 +360,7 @@ Partial Public Class MpiServer
 
     Private Sub PasteToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PasteToolStripMenuItem.Click
 
-        On Error GoTo a
+        On Error GoTo WriteBack
 
         Dim data As String
         Dim Row As Integer
@@ -397,7 +397,7 @@ Partial Public Class MpiServer
 
 ' Errors jump here, so rows pasted before a failure are still checked and written to the master
 ' table.
-a:
+WriteBack:
         HataKontrol()
         GroupGotur(TreeView1.SelectedNode.Text)
 
