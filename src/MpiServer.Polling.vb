@@ -95,10 +95,10 @@ Partial Public Class MpiServer
     End Sub
 
     Private Sub ReadValue()
-        Dim Tmp(3) As Byte
+        Dim Veri(3) As Byte
         Dim Tmp_ As Integer
-        Dim Tmp_i As UInt16 = 10000
-        Dim Tmp_s As String
+        Dim SayilanByt As UInt16 = 10000
+        Dim Deger As String
         Dim Offset As Byte
         Dim Nihai_ As Byte
         Dim Err_ As Boolean
@@ -133,22 +133,22 @@ Partial Public Class MpiServer
             ConFault = False
             Do
                 Err_ = False
-                Tmp(3) = Byt_Rcv_(Nihai_ + YeniByt + Offset)
+                Veri(3) = Byt_Rcv_(Nihai_ + YeniByt + Offset)
                 ' Each 16 in the data takes one extra byte, so Offset shifts every later read.
-                ' Tmp_i holds the YeniByt already counted, so packed Boolean rows re-reading the
+                ' SayilanByt holds the YeniByt already counted, so packed Boolean rows re-reading the
                 ' same byte do not add the offset twice. It starts at 10000 so position 0 is not
                 ' suppressed.
-                If (Tmp(3) = 16) And (Tmp_i <> YeniByt) Then
+                If (Veri(3) = 16) And (SayilanByt <> YeniByt) Then
                     Offset = Offset + 1
-                    Tmp_i = YeniByt
+                    SayilanByt = YeniByt
                 End If
 
                 ' Cells(5) holds the type name, and the strings must match exactly, including the
-                ' "Usigned" spelling. If no name matches, Tmp_s keeps its previous value.
+                ' "Usigned" spelling. If no name matches, Deger keeps its previous value.
                 If DataGridView2.Rows(RowNo_).Cells(5).Value = "Boolean" Then
-                    Bytes = BitConverter.GetBytes(Tmp(3))
+                    Bytes = BitConverter.GetBytes(Veri(3))
                     BitArrayVal = New Collections.BitArray(Bytes)
-                    Tmp_s = BitArrayVal(DataGridView2.Rows(RowNo_).Cells(12).Value)
+                    Deger = BitArrayVal(DataGridView2.Rows(RowNo_).Cells(12).Value)
                     ' Consecutive Boolean rows with equal cells 1, 9, 10 and 11 and a bit index in
                     ' cells(12) take their bits from the same byte, so YeniByt is not advanced.
                     If (DataGridView2.RowCount - 1 >= (RowNo_ + 1)) Then
@@ -164,30 +164,30 @@ NextByte:
                     YeniByt = YeniByt + 1
 
                 ElseIf DataGridView2.Rows(RowNo_).Cells(5).Value = "Usigned int8" Then
-                    Tmp_s = Tmp(3)
+                    Deger = Veri(3)
                     YeniByt = YeniByt + 1
                 ElseIf DataGridView2.Rows(RowNo_).Cells(5).Value = "Signed int8" Then
-                    If Tmp(3) < 128 Then
-                        Tmp_s = Tmp(3)
+                    If Veri(3) < 128 Then
+                        Deger = Veri(3)
                     Else
                         ' Two's complement: 200 becomes -56.
-                        Tmp_s = Tmp(3) - 256
+                        Deger = Veri(3) - 256
                     End If
 
                     YeniByt = YeniByt + 1
                 Else
 
 
-                    ' Multi-byte values arrive high byte first and are stored backwards in Tmp, so
+                    ' Multi-byte values arrive high byte first and are stored backwards in Veri, so
                     ' BitConverter's little-endian read yields the big-endian value. For example,
-                    ' 0x12 0x34 gives ToUInt16(Tmp, 2) = 4660.
-                    Tmp(2) = Byt_Rcv_(Nihai_ + YeniByt + 1 + Offset)
-                    If Tmp(2) = 16 Then Offset = Offset + 1
+                    ' 0x12 0x34 gives ToUInt16(Veri, 2) = 4660.
+                    Veri(2) = Byt_Rcv_(Nihai_ + YeniByt + 1 + Offset)
+                    If Veri(2) = 16 Then Offset = Offset + 1
                     If DataGridView2.Rows(RowNo_).Cells(5).Value = "Counter" Then
                         ' BCD: the high byte must be below 10. For example, bytes 05 23 give 523,
                         ' and 05 07 give 507 after zero-padding the low byte.
-                        If Tmp(3) < 10 Then
-                            Tmp_ = Hex(Tmp(3))
+                        If Veri(3) < 10 Then
+                            Tmp_ = Hex(Veri(3))
                         Else
                             ' The row's two bytes are passed over, so the next row is read from its own.
                             Err_ = True
@@ -195,21 +195,21 @@ NextByte:
                             GoTo RowDecoded
                         End If
 
-                        If Tmp(2) < 16 Then Tmp_ = Tmp_ & Chr(48)
+                        If Veri(2) < 16 Then Tmp_ = Tmp_ & Chr(48)
 
-                        Tmp_ = Tmp_ & Hex(Tmp(2))
-                        Tmp_s = Tmp_
+                        Tmp_ = Tmp_ & Hex(Veri(2))
+                        Deger = Tmp_
                         YeniByt = YeniByt + 2
                     ElseIf DataGridView2.Rows(RowNo_).Cells(5).Value = "Usigned int16" Then
-                        Tmp_s = BitConverter.ToUInt16(Tmp, 2)
+                        Deger = BitConverter.ToUInt16(Veri, 2)
                         YeniByt = YeniByt + 2
                     ElseIf DataGridView2.Rows(RowNo_).Cells(5).Value = "Signed int16" Then
-                        Tmp_s = BitConverter.ToInt16(Tmp, 2)
+                        Deger = BitConverter.ToInt16(Veri, 2)
                         YeniByt = YeniByt + 2
                     ElseIf DataGridView2.Rows(RowNo_).Cells(5).Value = "Simatic Time" Then
 
                         Try
-                            SiVal = BitConverter.GetBytes(Tmp(3))
+                            SiVal = BitConverter.GetBytes(Veri(3))
                             SiArr = New Collections.BitArray(SiVal)
                             ' Bits 4 and 5 of the high byte pick the multiplier 10, 100, 1000 or
                             ' 10000. For example, 0x21 0x50 gives multiplier 1000 and digits 150,
@@ -219,12 +219,12 @@ NextByte:
                             If SiArr(4) = False And SiArr(5) = True Then SiSayi = 1000
                             If SiArr(4) = True And SiArr(5) = True Then SiSayi = 10000
                             ' Bit 4 set keeps Hex at two digits, so Mid takes the low nibble on every base.
-                            SiPr = Hex(Tmp(3) Or &H10)
+                            SiPr = Hex(Veri(3) Or &H10)
                             SiPr = Mid(SiPr, 2, 1)
-                            If Tmp(2) < 16 Then SiPr = SiPr & Chr(48)
-                            SiPr = SiPr & Hex(Tmp(2))
+                            If Veri(2) < 16 Then SiPr = SiPr & Chr(48)
+                            SiPr = SiPr & Hex(Veri(2))
                             If S5Time(SiPr * SiSayi) = True Then
-                                Tmp_s = Ret_Sayi
+                                Deger = Ret_Sayi
                             Else
                                 Err_ = True
                             End If
@@ -238,34 +238,34 @@ NextByte:
 
                         ' Four bytes, high first. Every 16 met pushes the following reads one byte
                         ' further.
-                        Tmp(1) = Byt_Rcv_(Nihai_ + YeniByt + 2 + Offset)
-                        If Tmp(1) = 16 Then Offset = Offset + 1
-                        Tmp(0) = Byt_Rcv_(Nihai_ + YeniByt + 3 + Offset)
-                        If Tmp(0) = 16 Then Offset = Offset + 1
+                        Veri(1) = Byt_Rcv_(Nihai_ + YeniByt + 2 + Offset)
+                        If Veri(1) = 16 Then Offset = Offset + 1
+                        Veri(0) = Byt_Rcv_(Nihai_ + YeniByt + 3 + Offset)
+                        If Veri(0) = 16 Then Offset = Offset + 1
 
                         If DataGridView2.Rows(RowNo_).Cells(5).Value = "Usigned int32" Then
-                            Tmp_s = BitConverter.ToUInt32(Tmp, 0)
+                            Deger = BitConverter.ToUInt32(Veri, 0)
                             YeniByt = YeniByt + 4
                         ElseIf DataGridView2.Rows(RowNo_).Cells(5).Value = "Signed int32" Then
-                            Tmp_s = BitConverter.ToInt32(Tmp, 0)
+                            Deger = BitConverter.ToInt32(Veri, 0)
                             YeniByt = YeniByt + 4
 
                         ElseIf DataGridView2.Rows(RowNo_).Cells(5).Value = "Floatpoint" Then
-                            Tmp_s = BitConverter.ToSingle(Tmp, 0)
+                            Deger = BitConverter.ToSingle(Veri, 0)
                             YeniByt = YeniByt + 4
                         ElseIf DataGridView2.Rows(RowNo_).Cells(5).Value = "Time" Then
 
-                            Tmp_s = Time(BitConverter.ToInt32(Tmp, 0))
+                            Deger = Time(BitConverter.ToInt32(Veri, 0))
                             YeniByt = YeniByt + 4
                         ElseIf DataGridView2.Rows(RowNo_).Cells(5).Value = "Time Of Day" Then
-                            Tmp_s = TimeOfDay(BitConverter.ToUInt32(Tmp, 0))
+                            Deger = TimeOfDay(BitConverter.ToUInt32(Veri, 0))
                             YeniByt = YeniByt + 4
                         ElseIf DataGridView2.Rows(RowNo_).Cells(5).Value = "Date" Then
                             ' Only the first two of the four bytes give the day count added to
                             ' this fixed base date, but YeniByt still advances by 4.
                             Dim dtBaslangic As New Date(627667488000000000)
-                            dtBaslangic = dtBaslangic.AddDays(BitConverter.ToUInt16(Tmp, 2))
-                            Tmp_s = dtBaslangic.ToShortDateString
+                            dtBaslangic = dtBaslangic.AddDays(BitConverter.ToUInt16(Veri, 2))
+                            Deger = dtBaslangic.ToShortDateString
                             YeniByt = YeniByt + 4
                         End If
                     End If
@@ -286,7 +286,7 @@ RowDecoded:
                     ' A value is stored and raised only when it changed, or when an earlier error
                     ' on this row set ReadValueBlok, which forces the next good read through even
                     ' if unchanged.
-                    If DataGridView2.Rows(RowNo_).Cells(6).Value <> Tmp_s Or ReadValueBlok(RowNo_) = True Then
+                    If DataGridView2.Rows(RowNo_).Cells(6).Value <> Deger Or ReadValueBlok(RowNo_) = True Then
 
 
 
@@ -304,8 +304,8 @@ RowDecoded:
                         End If
 
 
-                        DataGridView2.Rows(RowNo_).Cells(6).Value = Tmp_s
-                        RaiseEvent ReadValue_(Me, RowNo_, Tmp_s)
+                        DataGridView2.Rows(RowNo_).Cells(6).Value = Deger
+                        RaiseEvent ReadValue_(Me, RowNo_, Deger)
                         ReadValueBlok(RowNo_) = False
                     End If
                 Else
@@ -327,7 +327,7 @@ ShowRow:
                 ' good one.
                 If SenkronBlok = False Then
                     If Senkron(RowNo_) > -1 Then
-                        DataGridView1.Rows(Senkron(RowNo_)).Cells(3).Value = Tmp_s
+                        DataGridView1.Rows(Senkron(RowNo_)).Cells(3).Value = Deger
                         DataGridView1.Rows(Senkron(RowNo_)).HeaderCell.Value = DataGridView2.Rows(RowNo_).HeaderCell.Value.ToString
 
                         If Err_ = False Then
