@@ -175,9 +175,9 @@ Partial Public Class MpiServer
 
             ' GroupEnable stores the inverse: True means the group is off. An unknown name reads
             ' as False, and setting it is ignored.
-            Dim TagNo As Integer = Array.IndexOf(GroupName, Name)
-            If TagNo > -1 Then
-                If GroupEnable(TagNo) = True Then
+            Dim GroupNo As Integer = Array.IndexOf(GroupName, Name)
+            If GroupNo > -1 Then
+                If GroupEnable(GroupNo) = True Then
                     Return False
                 Else
                     Return True
@@ -187,12 +187,12 @@ Partial Public Class MpiServer
             End If
         End Get
         Set(ByVal value As Boolean)
-            Dim TagNo As Integer = Array.IndexOf(GroupName, Name)
-            If TagNo > -1 Then
+            Dim GroupNo As Integer = Array.IndexOf(GroupName, Name)
+            If GroupNo > -1 Then
                 If value = True Then
-                    GroupEnable(TagNo) = False
+                    GroupEnable(GroupNo) = False
                 Else
-                    GroupEnable(TagNo) = True
+                    GroupEnable(GroupNo) = True
                 End If
             End If
         End Set

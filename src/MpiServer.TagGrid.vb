@@ -52,11 +52,11 @@ Partial Public Class MpiServer
 
     Private Sub GroupGetir(ByVal GroupName As String)
 
-        Dim Oran() As String
+        Dim Bol() As String
         Dim t As Integer
         Dim SayiAz As Integer
 
-        Oran = Split(GroupName, "'")
+        Bol = Split(GroupName, "'")
 
         ' With AllowUserToAddRows the last grid row is the new-row placeholder, so the row just
         ' added by Rows.Add sits second from the end.
@@ -67,7 +67,7 @@ Partial Public Class MpiServer
         End If
 
         For t = 0 To DataGridView2.RowCount - 1
-            If Oran(0) = DataGridView2.Rows(t).Cells(1).Value Then
+            If Bol(0) = DataGridView2.Rows(t).Cells(1).Value Then
                 DataGridView1.Rows.Add()
                 DataGridView1.Rows(DataGridView1.RowCount - SayiAz).Cells(0).Value = DataGridView2.Rows(t).Cells(3).Value
                 DataGridView1.Rows(DataGridView1.RowCount - SayiAz).Cells(1).Value = DataGridView2.Rows(t).Cells(4).Value

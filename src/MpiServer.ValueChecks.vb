@@ -79,9 +79,9 @@ Partial Public Class MpiServer
 
                     For e As Integer = 0 To TreeView1.Nodes.Item(q).Nodes.Item(w).Nodes.Count - 1
 
-                        Dim Bitir() As String = Split(TreeView1.Nodes.Item(q).Nodes.Item(w).Nodes.Item(e).Text, "'")
+                        Dim Bol() As String = Split(TreeView1.Nodes.Item(q).Nodes.Item(w).Nodes.Item(e).Text, "'")
 
-                        If BulTek = Bitir(0) Then
+                        If BulTek = Bol(0) Then
                             ' A taken name skips the Return and tries the next number.
                             GoTo Devam1
                         End If
