@@ -348,9 +348,9 @@ Partial Public Class MpiServer
         ' RowCount - 2 skips the new-row placeholder.
         For t = 0 To DataGridView1.RowCount - 2
             If DataGridView1.Rows(t).Selected = True Or DataGridView1.Rows(t).Cells(0).Selected = True Then
-                ' Each row is five cells joined by Chr(2) and ended by "¶", after the
+                ' Each row is five cells joined by STX and ended by "¶", after the
                 ' "CopyRow_WinTr¶" header.
-                str = str & DataGridView1.Rows(t).Cells(0).Value & Chr(2) & DataGridView1.Rows(t).Cells(1).Value & Chr(2) & DataGridView1.Rows(t).Cells(2).Value & Chr(2) & DataGridView1.Rows(t).Cells(3).Value & Chr(2) & DataGridView1.Rows(t).Cells(4).Value & "¶"
+                str = str & DataGridView1.Rows(t).Cells(0).Value & STX & DataGridView1.Rows(t).Cells(1).Value & STX & DataGridView1.Rows(t).Cells(2).Value & STX & DataGridView1.Rows(t).Cells(3).Value & STX & DataGridView1.Rows(t).Cells(4).Value & "¶"
             End If
         Next
 
@@ -384,7 +384,7 @@ Partial Public Class MpiServer
             ' rows keep their copied order.
             DataGridView1.Rows.Insert(Row)
 
-            ColName = Split(t(i), Chr(2))
+            ColName = Split(t(i), STX)
             DataGridView1.Rows(Row).Cells(0).Value = ColName(0)
             ' The pasted tag name is made unique against both grids and NotAvaTagName.
             DataGridView1.Rows(Row).Cells(1).Value = CopyTagNameKontrol(ColName(1))

@@ -215,7 +215,7 @@ Devam1:
                 str = Mid(str, i, 1) & " Illegal Character"
                 RaiseEvent GenericErr_(Me, str)
                 Return (False)
-            ElseIf Mid(str, i, 1) = Chr(2) Then
+            ElseIf Mid(str, i, 1) = STX Then
                 str = Mid(str, i, 1) & " Illegal Character"
                 RaiseEvent GenericErr_(Me, str)
                 Return (False)
