@@ -144,7 +144,7 @@ Partial Public Class MpiServer
         DisConnect.Enabled = True
         Connect.Enabled = False
 
-        ProgressBar1.Visible = 1
+        ProgressBar1.Visible = True
         ' Port, baud rates and both addresses must be read before the port is set up and before
         ' ConnectStrYap uses them.
         NetPropertDoldur()
@@ -184,10 +184,10 @@ Partial Public Class MpiServer
             DataGridView1.Rows(i).DefaultCellStyle.BackColor = Color.White
         Next
 
-        NewButton.Enabled = 0
-        OpenButton.Enabled = 0
-        SaveButton.Enabled = 0
-        SaveAs.Enabled = 0
+        NewButton.Enabled = False
+        OpenButton.Enabled = False
+        SaveButton.Enabled = False
+        SaveAs.Enabled = False
 
         GroupCnt = 0
         ReDim GroupName(-1)
@@ -208,8 +208,8 @@ Partial Public Class MpiServer
         ReDim Preserve GroupEnable(GroupCnt - 1)
 
         If Not SerialPort1.IsOpen Then SerialPort1.Open()
-        TimeOut.Enabled = 1
-        Poke.Enabled = 1
+        TimeOut.Enabled = True
+        Poke.Enabled = True
         PollSyc_ = 0
         ' The value stays between 21 and 254; after 254 it wraps back to 20.
         If PokeNo_ < 254 Then

@@ -303,15 +303,15 @@ Partial Public Class MpiServer
 
 
                 ' Ctrl+C, Ctrl+X and Ctrl+V arrive as control characters 3, 24 and 22.
-                If Asc(e.KeyChar) = "3" Then
+                If Asc(e.KeyChar) = 3 Then
                     CopyToolStripMenuItem.PerformClick()
                 End If
 
-                If Asc(e.KeyChar) = "24" Then
+                If Asc(e.KeyChar) = 24 Then
                     CutToolStripMenuItem.PerformClick()
                 End If
 
-                If Asc(e.KeyChar) = "22" Then
+                If Asc(e.KeyChar) = 22 Then
                     PasteToolStripMenuItem.PerformClick()
                 End If
 
